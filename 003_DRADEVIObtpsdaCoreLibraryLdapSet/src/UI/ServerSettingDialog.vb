@@ -239,8 +239,8 @@ Public Class ServerSettingDialog
 #Region "Button"
     'OK button clciked
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
-        ' btnOK.DialogResult is OK, so clicking it would close the form. Resetting DialogResult to
-        ' None keeps the dialog open until the fields pass the checks.
+        ' btnOK has no DialogResult of its own (under Mono a button's DialogResult closes the form
+        ' before this runs), so the dialog stays open until the fields pass the checks.
         If chkData() = False Then
             Me.DialogResult = Windows.Forms.DialogResult.None
             Return
