@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using System.Collections.Specialized;
 using DRADEVIO.bt.psda.Core.PluginAppInterface.pluginInterface;
 using DRADEVIO.bt.psda.Core.DataContainer.BeanDefine;
-using DRADEVIO.bt.psda.Core.PluginAppInterface.lmuInterface;
 using System.IO;
 
 namespace DRADEVIO.bt.psda.Plugin.LMU

@@ -61,7 +61,7 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
             string sRootDir = Path.GetPathRoot(this.textBoxLogSaveDir.Text);
             // UNC is rejected before DriveInfo is built, since DriveInfo accepts only a drive root
             // or letter.
-            Uri uri = new Uri(sRootDir);
+            Uri uri = new Uri("file://" + sRootDir);
 
             // UNC ドライブは不可
             if (uri.IsUnc)
@@ -92,7 +92,7 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
             if (dlg.ShowDialog() == DialogResult.OK)
             {
                 string sRootDir = Path.GetPathRoot(dlg.SelectedPath);
-                Uri uri = new Uri(sRootDir);
+                Uri uri = new Uri("file://" + sRootDir);
 
                 // UNC ドライブは不可
                 if (uri.IsUnc)

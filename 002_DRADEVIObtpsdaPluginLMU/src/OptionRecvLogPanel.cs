@@ -85,7 +85,7 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
             // ドライブがFixed＋NTFSのみ
             string sPathRoot = System.IO.Path.GetPathRoot(dlg.SelectedPath);
             // UNC roots are caught here first because DriveInfo throws for network share paths.
-            System.Uri uriCheck = new Uri(sPathRoot);
+            System.Uri uriCheck = new Uri("file://" + sPathRoot);
             if (uriCheck.IsUnc)
             {
                 MessageBox.Show(Message.Option_RecvLog_Not_FixedDrive, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information);
@@ -235,7 +235,7 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
                 string sPathRoot = System.IO.Path.GetPathRoot(dlg2.SelectedPath);
                 // These are the same fixed-drive, NTFS and access checks that apply to the
                 // receive-log folder.
-                System.Uri uriCheck = new Uri(sPathRoot);
+                System.Uri uriCheck = new Uri("file://" + sPathRoot);
                 if (uriCheck.IsUnc)
                 {
                     MessageBox.Show(Message.Option_RecvLog_Not_FixedDrive, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information);
