@@ -220,8 +220,8 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
                 }
             }
 
-            // プロセスはまだ起動していない
-            m_bExecute = false;
+            // 起動済みのプロセスが残っていなければ未実行
+            m_bExecute = ( m_lmuProcess != null );
 
             // NTFSでない場合はポップアップを表示する
             LogSaveDirChange bl = new LogSaveDirChange();

@@ -18,6 +18,7 @@ namespace DRADEVIO.bt.psda
         LMUFileOpen,
         LMUSelectedRecv,
         LMUPeriodicalRecv,
+        LMUOption,
         SetDevice,
         Collect,
         CollectCancel,

@@ -28,6 +28,14 @@ namespace PsdaHost
             { "istarget", IsTargetJob },
             { "import", ImportJob },
             { "delete", DeleteJob },
+            { "LMUOption", OptionJob.Run },
+            { "regist", RegistJob.Run },
+            { "LMUViewer", ActionJobs.Job("LMUViewer") },
+            { "LMURecv", ActionJobs.Job("LMURecv") },
+            { "LMUExport", ActionJobs.Job("LMUExport") },
+            { "LMUFileOpen", ActionJobs.Job("LMUFileOpen") },
+            { "LMUSelectedRecv", ActionJobs.Job("LMUSelectedRecv") },
+            { "LMUPeriodicalRecv", ActionJobs.Job("LMUPeriodicalRecv") },
         };
 
         [STAThread]
