@@ -7,7 +7,7 @@ Public Module MainModule
     Public Sub Main()
         Application.EnableVisualStyles()
         MyApp = New CMyApp
-        Application.Run(New RegistGroupListForm)
+        Call New RegistGroupListForm().ShowDialog()
     End Sub
 End Module
 

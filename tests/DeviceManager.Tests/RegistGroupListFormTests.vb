@@ -5,7 +5,7 @@
 Public Class RegistGroupListFormTests
     Implements IDisposable
 
-    Private ReadOnly m_Form As RegistGroupListForm
+    Private m_Form As RegistGroupListForm
 
     Public Sub New()
         MainModule.MyApp = New CMyApp
@@ -66,6 +66,37 @@ Public Class RegistGroupListFormTests
             Grid.Rows(index).Selected = True
         Next
         m_Form.GetType().GetMethod("updateButtonEnableDisable", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(m_Form, Nothing)
+    End Sub
+
+    <Fact>
+    Public Sub TheStartEndsOnOkAndTheNextStartShowsTheList()
+        m_Form.Close()
+        Dim pressed As Boolean = False
+        Dim leftOpen As Boolean = False
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   Dim f = Application.OpenForms.OfType(Of RegistGroupListForm)().FirstOrDefault(Function(x) x.Visible)
+                                   If f Is Nothing Then Exit Sub
+                                   If pressed Then
+                                       ' OK left the list open: close it so that Main returns, and fail.
+                                       timer.Stop()
+                                       leftOpen = True
+                                       f.Close()
+                                       Exit Sub
+                                   End If
+                                   pressed = True
+                                   m_Form = f
+                                   SelectRows(1)
+                                   Ctl(Of Button)("btnSetDefault").PerformClick()
+                                   Ctl(Of Button)("btnOK").PerformClick()
+                               End Sub
+        timer.Start()
+        MainModule.Main()
+        timer.Stop()
+        Assert.True(pressed)
+        Assert.False(leftOpen, "OK did not close the group list")
+        MainModule.MyApp = New CMyApp
+        Assert.Equal({False, True}, MainModule.MyApp.RegistGroupList.Select(Function(g) g.IsDefault).ToArray())
     End Sub
 
     <Fact>
