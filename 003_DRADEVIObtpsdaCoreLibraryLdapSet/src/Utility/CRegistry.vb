@@ -37,10 +37,12 @@ Namespace Utility
             If key Is Nothing Then
                 '存在しない場合
                 key = myRegistry.CreateSubKey(myRegistryKey)
+                key.Close()
                 Return Nothing
             Else
                 'データの取得
-                Return key.GetValue(sItem)
+                GetValue = key.GetValue(sItem)
+                key.Close()
             End If
         End Function
 
@@ -58,10 +60,12 @@ Namespace Utility
             For Each sName In key.GetValueNames()
                 ' This is an exact, case-sensitive match on the value name.
                 If sName.Equals(sItem) Then
+                    key.Close()
                     Return True
                 End If
             Next
 
+            key.Close()
             Return False
         End Function
 
@@ -71,6 +75,7 @@ Namespace Utility
 
             'データの書き込み
             key.SetValue(sItem, value)
+            key.Close()
         End Sub
 
         Public Sub DeleteValue(ByVal sItem As String)
@@ -93,15 +98,19 @@ Namespace Utility
         Public Sub DeleteSubKey(ByVal sSubKey As String)
             ' DeleteSubKey and CreateSubKey take a name relative to REDISTRY_DIR, not to this
             ' instance's subkey. RegistryKey.DeleteSubKey throws if the target still has subkeys.
-            If Not myRegistry.OpenSubKey(REDISTRY_DIR & "\" & sSubKey) Is Nothing Then
+            key = myRegistry.OpenSubKey(REDISTRY_DIR & "\" & sSubKey)
+            If Not key Is Nothing Then
+                key.Close()
                 myRegistry.DeleteSubKey(REDISTRY_DIR & "\" & sSubKey)
             End If
         End Sub
 
         Public Sub CreateSubKey(ByVal sSubKey As String)
-            If myRegistry.OpenSubKey(REDISTRY_DIR & "\" & sSubKey) Is Nothing Then
-                myRegistry.CreateSubKey(REDISTRY_DIR & "\" & sSubKey)
+            key = myRegistry.OpenSubKey(REDISTRY_DIR & "\" & sSubKey)
+            If key Is Nothing Then
+                key = myRegistry.CreateSubKey(REDISTRY_DIR & "\" & sSubKey)
             End If
+            key.Close()
         End Sub
     End Class
 End Namespace

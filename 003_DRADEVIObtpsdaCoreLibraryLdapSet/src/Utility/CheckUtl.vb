@@ -401,12 +401,12 @@ Namespace Utility
             Dim byteChr As Byte
 
             ' Digits 0-9, A-Z and a-z pass, and non-ASCII bytes lie above 0x7A and always fail.
-            ' Byte 0x20 passes when bInSpace is True, because it then equals byteChr. Otherwise it
-            ' is below byteChr and rejected.
+            ' Byte 0x20 passes when bInSpace is True, because it then equals byteChr. Otherwise
+            ' byteChr is the digit 0, so every byte below the digits is rejected.
             If bInSpace = True Then
                 byteChr = &H20
             Else
-                byteChr = &H21
+                byteChr = &H30
             End If
 
             Dim byteSrcAns() As Byte = System.Text.Encoding.UTF8.GetBytes(strCheckValue)
