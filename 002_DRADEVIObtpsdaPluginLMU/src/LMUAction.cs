@@ -429,17 +429,18 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
 				if (bTarget) {
 					m_TargetDeviceList.Add(args.Key);
 					bChanged = true;
-				}
 
-				// This runs only when the key is not already in the list, whether or not the
-				// device was just added. It sends a lock (flag false) for that key, and the
-				// handler is called without a null check, unlike in Execute.
-				EditLockEventArgs eventArgs = new EditLockEventArgs(
-						args.Key, PluginId, ExtensionId, ActionId, false);
-				_OnDeviceEdit(this, eventArgs);
+					// A device that joins the list is locked (flag false) as in Execute, so that
+					// the exit releases it with the others.
+					if (null != _OnDeviceEdit) {
+						EditLockEventArgs eventArgs = new EditLockEventArgs(
+								args.Key, PluginId, ExtensionId, ActionId, false);
+						_OnDeviceEdit(this, eventArgs);
 
-				if (false == eventArgs.Result) {
-					throw new ApplicationException();
+						if (false == eventArgs.Result) {
+							throw new ApplicationException();
+						}
+					}
 				}
 			}
 

@@ -776,12 +776,18 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
             }
 
             // パイプクライアントをCloseする
-            m_PipeClient.Close();
-            m_PipeClient = null;
+            if( m_PipeClient != null )
+            {
+                m_PipeClient.Close();
+                m_PipeClient = null;
+            }
 
             // LMUプロセスが終了するまで待機
-            m_lmuProcess.WaitForExit();
-            m_lmuProcess = null;
+            if( m_lmuProcess != null )
+            {
+                m_lmuProcess.WaitForExit();
+                m_lmuProcess = null;
+            }
 
             // イベントフラグを確定
             m_ExitEvent.Set();
@@ -1739,8 +1745,13 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
             }
             finally
             {
-                // The probe file is removed on every path, and a failed delete is ignored, so the
-                // result depends only on the write and read.
+                // A probe left open by an I/O error is closed first. The probe file is removed on
+                // every path, and a failed delete is ignored, so the result depends only on the
+                // write and read.
+                if (testFile != null)
+                {
+                    testFile.Close();
+                }
                 if (System.IO.File.Exists(testFilePath))
                 {
                     try

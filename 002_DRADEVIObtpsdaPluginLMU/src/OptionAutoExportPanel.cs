@@ -154,6 +154,7 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
                 {
                     m_nLogMaxSize = dlg.MaxSize;
                 }
+                dlg.Dispose();
             }
             else
             {
@@ -164,6 +165,7 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
                 {
                     m_nLogMaxRatio = dlg.Ratio;
                 }
+                dlg.Dispose();
             }
         }
 
@@ -179,6 +181,7 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
 
             if (dlg.ShowDialog() != System.Windows.Forms.DialogResult.OK)
             {// Cancel
+                dlg.Dispose();
                 return;
             }
 
@@ -187,10 +190,12 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
             {// アクセス不能
                 MessageBox.Show(Message.Common_Folder_AccessDeny, Application.ProductName,
                                 MessageBoxButtons.OK, MessageBoxIcon.Information);
+                dlg.Dispose();
                 return;
             }
 
             textBoxExportSaveDir.Text = dlg.SelectedPath;
+            dlg.Dispose();
         }
 
         /// <summary>

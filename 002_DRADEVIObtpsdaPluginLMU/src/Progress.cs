@@ -70,8 +70,9 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
         {
             int pos = progressBar.Value;
             // Step is 1, so moving from 40 to 100 takes 60 steps, each one repainted. The calling
-            // thread is blocked until the loop ends.
-            while (pos < m_nMax)
+            // thread is blocked until the loop ends. The bar stops at its Maximum, and so does
+            // the loop.
+            while (pos < m_nMax && pos < progressBar.Maximum)
             {
                 progressBar.PerformStep();
                 progressBar.Refresh();
@@ -91,7 +92,7 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
             // position.
             m_nMax = nMax;
             int pos = progressBar.Value;
-            while (pos < m_nMax)
+            while (pos < m_nMax && pos < progressBar.Maximum)
             {
                 progressBar.PerformStep();
                 progressBar.Refresh();

@@ -43,9 +43,8 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
 
             var path = new FileInfo( strPath );
 
-            // With bDirectory set, only the parent folder of strPath is checked, so a missing file
-            // in an existing folder still returns true.
-            return ( bDirectory ) ? path.Directory.Exists : path.Exists;
+            // With bDirectory set, strPath itself is checked as a folder.
+            return ( bDirectory ) ? Directory.Exists( strPath ) : path.Exists;
         }
         #endregion
         /// <summary>

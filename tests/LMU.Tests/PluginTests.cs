@@ -186,7 +186,7 @@ namespace LMU.Tests
         {
             Shared.InitPlugin();
             List<Bean> devices = new List<Bean> { Shared.Device("1", "00:11:22:33:44:55"), Shared.Device("2", "00:11:22:33:44:66") };
-            Plugin.GetAction("LMU", "LMURecv", devices, new StringCollection { "2" });
+            LMUAction action = (LMUAction)Plugin.GetAction("LMU", "LMURecv", devices, new StringCollection { "2" }).Single();
             Assert.Same(devices[1], Plugin.GetDeviceInfo("2"));
             Assert.Null(Plugin.GetDeviceInfo("9"));
 
@@ -200,6 +200,24 @@ namespace LMU.Tests
             Assert.Same(changed, Plugin.GetDeviceInfo("2"));
             Assert.Same(changed, devices[1]);
             Assert.Equal("2", sChanged);
+
+            // An action hears of a device that is neither its target nor flagged: nothing to lock.
+            List<string> locked = new List<string>();
+            action.OnDeviceInfoEditLock += (sender, e) => { locked.Add(e.Key); e.Result = true; };
+            Plugin.OnDevInfoChanged += action.OnDevInfoChanged;
+            Bean notTarget = Shared.Device("1", "00:11:22:33:44:55");
+            notTarget.SetValue("IsLMUTargetDevice", false);
+            Plugin.SetDeviceInfo(notTarget);
+            Plugin.OnDevInfoChanged -= action.OnDevInfoChanged;
+            Assert.Empty(locked);
+        }
+
+        [Fact]
+        public void IsExistPath_checks_the_folder_itself()
+        {
+            string sFolder = Shared.NewFolder();
+            Assert.True(Utility.IsExistPath(sFolder, true));
+            Assert.False(Utility.IsExistPath(Path.Combine(sFolder, "missing"), true));
         }
 
         [Fact]

@@ -207,6 +207,25 @@ namespace LMU.Tests
             Assert.False(Find<RadioButton>(panel, "radioButtonStop").Checked);
         }
 
+        [Fact]
+        public void Progress_moves_no_further_than_its_bar()
+        {
+            using (Progress progress = new Progress())
+            {
+                System.Threading.Thread thread = new System.Threading.Thread(() =>
+                {
+                    progress.MoveSmooth(150);
+                    progress.SetPos(50);
+                    progress.SetMoveMax(150);
+                    progress.MoveSmooth();
+                });
+                thread.IsBackground = true;
+                thread.Start();
+                Assert.True(thread.Join(10000), "MoveSmooth went on past the bar's maximum");
+                Assert.Equal(100, progress.GetPos());
+            }
+        }
+
         /// <summary>The simulated device mfp-office.localhost with these attributes besides its passwords.</summary>
         private void Sim(string sAttributes)
         {
