@@ -128,7 +128,7 @@ Public Class RegistGroupListForm
             Return
         End If
         ' Only GroupName is taken back from the dialog; any other field changed there is dropped.
-        DirectCast(GroupList.SelectedRows(0).Tag, Core.DeviceManager.AppOption.RegistGroup.CRegistGroup).GroupName = FEditGroup.RegistGroup.GroupName
+        Group.GroupName = FEditGroup.RegistGroup.GroupName
         m_GroupList.Save()
         If Group.IsDefault Then
             ' The cell is updated in place instead of calling updateList, so the current selection
