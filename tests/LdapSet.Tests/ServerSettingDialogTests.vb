@@ -1,6 +1,7 @@
 ''' <summary>
-''' ServerSettingDialog shown modally as a caller shows it (jobs L1 to L4 and L8). Its controls and
-''' handlers are Friend/Private, so they are reached by reflection.
+''' ServerSettingDialog shown modally as a caller shows it: a new entry, an edit, the checks, the
+''' options and the common texts. Its controls and handlers are Friend/Private, so they are reached
+''' by reflection.
 ''' </summary>
 Public Class ServerSettingDialogTests
 

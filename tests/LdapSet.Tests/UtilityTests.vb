@@ -1,4 +1,4 @@
-''' <summary>CheckUtl rules (L7), CryptoAES (L5) and CRegistry (L6).</summary>
+''' <summary>CheckUtl rules, CryptoAES and CRegistry.</summary>
 Public Class UtilityTests
 
     Private Shared ReadOnly CodeType As Type = GetType(CheckUtl).GetNestedType("EChkErrorCode", BindingFlags.NonPublic)
