@@ -224,12 +224,12 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
             m_bExecute = ( m_lmuProcess != null );
 
             // NTFSでない場合はポップアップを表示する
-            LogSaveDirChange bl = new LogSaveDirChange();
-            bl.SetDocumentFolder( DocumentFolder );
+            LogSaveDirChange logSaveDirChange = new LogSaveDirChange();
+            logSaveDirChange.SetDocumentFolder( DocumentFolder );
             // Each of the three folder checks is shown as a dialog. Cancelling any of them aborts
             // the launch before CanExecuteFunction runs and before any process is started.
-            if( bl.IsLogSaveDirNTFS() == false ){
-                if(bl.ShowDialog() != DialogResult.OK)
+            if( logSaveDirChange.IsLogSaveDirNTFS() == false ){
+                if(logSaveDirChange.ShowDialog() != DialogResult.OK)
                 {
                     return false;
                 }
