@@ -12,7 +12,7 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
 	public class AutoExportDirAccessDeny : System.Windows.Forms.Form
 	{
 		private const string m_sSectionSetup = @"Setup";
-		private const string m_sKeyLogSaveDir = @"Setup.AutoExpDir";
+		private const string m_sKeyAutoExpDir = @"Setup.AutoExpDir";
 		private string m_sDocFolder;
 
 		private System.ComponentModel.IContainer components = null;
@@ -58,7 +58,7 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
 
 			string directory = null;
 			// When Read returns false, ExportedLog under the document folder is shown instead.
-			if (!ProfIO.Read(m_sSectionSetup, m_sKeyLogSaveDir, ref directory))
+			if (!ProfIO.Read(m_sSectionSetup, m_sKeyAutoExpDir, ref directory))
 			{
 				directory = Path.Combine(m_sDocFolder, @"ExportedLog");
 			}
