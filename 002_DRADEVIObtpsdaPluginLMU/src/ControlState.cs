@@ -97,11 +97,9 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
 		/// <returns>ê≥èÌèIóπÇÃîªíËAé∏îsÇÃîªíËÅB</returns>
 		public bool Set(ControlState.INDEX Index, bool bFlag)
 		{
-			ControlState.INDEX member = Index;
-
 			// Each INDEX value maps to exactly one field. A value outside 0 to 8, such as one cast
 			// from an int, reaches default and returns false with no field changed.
-			switch (member)
+			switch (Index)
 			{
 				// A new INDEX member needs a case here and in Get(INDEX). Without it, Set reports
 				// false and Get returns false for that member.
@@ -192,9 +190,8 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
 			// false is both the stored value of a cleared flag and the result for an unknown
 			// index. The return value alone does not tell these two cases apart.
 			bool result = false;
-			ControlState.INDEX member = Index;
 
-			switch (member)
+			switch (Index)
 			{
 				// Follows the same case order as Set(INDEX, bool). Both switches must cover the
 				// same members so that a flag set by index can be read back by index.
