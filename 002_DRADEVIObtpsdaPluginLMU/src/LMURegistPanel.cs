@@ -359,15 +359,15 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
 
         private bool FuncOpenAPIStart()
         {
-            bool ret = false;
+            bool bCancel = false;
             m_prog.MoveSmooth(m_nAryProgPer[1]);
             m_eErrCodeThrd = THREAD_ERR.None;
-            if (!AuthProcOpenAPI(ref ret))
+            if (!AuthProcOpenAPI(ref bCancel))
             {
-                // ret is passed in as the cancel flag, so a cancelled password dialog makes this
+                // AuthProcOpenAPI sets bCancel, so a cancelled password dialog makes this
                 // return true and Load shows no warning; any other authentication failure returns
                 // false.
-                return ret;
+                return bCancel;
             }
             m_prog.MoveSmooth(m_nAryProgPer[4]);
             if (!GetDevProcOpenAPI())
@@ -1629,8 +1629,8 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
             bool bLogOut = false;
             // A job log still being created stops here before TestAuthentication; if
             // IsLogFileCreating itself returns an error, authentication is tested anyway.
-            LogManageErrorCode ret2 = m_JobLogMng.IsLogFileCreating(sLoginName, sPass, ref bLogOut, ref cert);
-            if (ret2 == LogManageErrorCode.LMU_NO_ERROR)
+            LogManageErrorCode nRes = m_JobLogMng.IsLogFileCreating(sLoginName, sPass, ref bLogOut, ref cert);
+            if (nRes == LogManageErrorCode.LMU_NO_ERROR)
             {
                 if (bLogOut == true)
                 {
@@ -1825,12 +1825,12 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
 
                     bgWkSetDevInfo.ReportProgress(70);
                     //Log_Receive_APP をMFPに設定
-                    LogManageErrorCode ret3 = m_JobLogMng.SetApplication(sLoginName, sPass, sInfoPass);
-                    if (ret3 != LogManageErrorCode.LMU_NO_ERROR)
+                    LogManageErrorCode nResSetApp = m_JobLogMng.SetApplication(sLoginName, sPass, sInfoPass);
+                    if (nResSetApp != LogManageErrorCode.LMU_NO_ERROR)
                     {
                         // Codes not listed leave m_eErrCodeThrd at None, and the caller shows the
                         // plain failure message.
-                        switch (ret3)
+                        switch (nResSetApp)
                         {
                             case LogManageErrorCode.LMU_ERR_APP_CANNOT_INSTALL:
                                 m_eErrCodeThrd = THREAD_ERR.InvalidSolutionKey;
