@@ -55,11 +55,11 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
             if (LMUPlugin.IsDirectoryAccessible(textBoxLogSaveDir.Text))
             {
                 //受信ログを格納しているか？
-                foreach (string sDeviceIP in m_lmuOption.TargetDeviceList)
+                foreach (string sDeviceKey in m_lmuOption.TargetDeviceList)
                 {
                     // Only files at the top level of each device's folder are counted. Finding one
                     // blocks any change of the receive-log folder.
-                    string sLogSaveDir = m_lmuOption.GetInternalLogSaveDirSub(sDeviceIP);
+                    string sLogSaveDir = m_lmuOption.GetInternalLogSaveDirSub(sDeviceKey);
 
                     if (Directory.Exists(sLogSaveDir))
                     {
