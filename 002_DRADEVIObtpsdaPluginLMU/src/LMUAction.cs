@@ -44,24 +44,24 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
 			// meantime.
 			add
 			{
-				EventHandler<EditLockEventArgs> _OnDeviceEdit2;
-				EventHandler<EditLockEventArgs> _OnDeviceEdit3 = _OnDeviceEdit;
+				EventHandler<EditLockEventArgs> previous;
+				EventHandler<EditLockEventArgs> current = _OnDeviceEdit;
 				do {
-					_OnDeviceEdit2 = _OnDeviceEdit3;
-					EventHandler<EditLockEventArgs> _OnDeviceEdit4 = (EventHandler<EditLockEventArgs>)System.Delegate.Combine(_OnDeviceEdit2, value);
-					_OnDeviceEdit3 = System.Threading.Interlocked.CompareExchange(ref _OnDeviceEdit, _OnDeviceEdit4, _OnDeviceEdit2);
-				} while ((object)_OnDeviceEdit3 != (object)_OnDeviceEdit2);
+					previous = current;
+					EventHandler<EditLockEventArgs> updated = (EventHandler<EditLockEventArgs>)System.Delegate.Combine(previous, value);
+					current = System.Threading.Interlocked.CompareExchange(ref _OnDeviceEdit, updated, previous);
+				} while ((object)current != (object)previous);
 			}
 			// Same retry loop as add, but using Delegate.Remove.
 			remove
 			{
-				EventHandler<EditLockEventArgs> _OnDeviceEdit2;
-				EventHandler<EditLockEventArgs> _OnDeviceEdit3 = _OnDeviceEdit;
+				EventHandler<EditLockEventArgs> previous;
+				EventHandler<EditLockEventArgs> current = _OnDeviceEdit;
 				do {
-					_OnDeviceEdit2 = _OnDeviceEdit3;
-					EventHandler<EditLockEventArgs> _OnDeviceEdit4 = (EventHandler<EditLockEventArgs>)System.Delegate.Remove(_OnDeviceEdit2, value);
-					_OnDeviceEdit3 = System.Threading.Interlocked.CompareExchange(ref _OnDeviceEdit, _OnDeviceEdit4, _OnDeviceEdit2);
-				} while ((object)_OnDeviceEdit3 != (object)_OnDeviceEdit2);
+					previous = current;
+					EventHandler<EditLockEventArgs> updated = (EventHandler<EditLockEventArgs>)System.Delegate.Remove(previous, value);
+					current = System.Threading.Interlocked.CompareExchange(ref _OnDeviceEdit, updated, previous);
+				} while ((object)current != (object)previous);
 			}
 		}
 
@@ -71,25 +71,25 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
 		{
 			add
 			{
-				EventHandler<DeviceAccessEventArgs> _OnAccessEvent2;
-				EventHandler<DeviceAccessEventArgs> _OnAccessEvent3 = _OnAccessEvent;
+				EventHandler<DeviceAccessEventArgs> previous;
+				EventHandler<DeviceAccessEventArgs> current = _OnAccessEvent;
 				do
 				{
-					_OnAccessEvent2 = _OnAccessEvent3;
-					EventHandler<DeviceAccessEventArgs> _OnAccessEvent4 = (EventHandler<DeviceAccessEventArgs>)System.Delegate.Combine(_OnAccessEvent2, value);
-					_OnAccessEvent3 = System.Threading.Interlocked.CompareExchange(ref _OnAccessEvent, _OnAccessEvent4, _OnAccessEvent2);
-				} while ((object)_OnAccessEvent3 != (object)_OnAccessEvent2);
+					previous = current;
+					EventHandler<DeviceAccessEventArgs> updated = (EventHandler<DeviceAccessEventArgs>)System.Delegate.Combine(previous, value);
+					current = System.Threading.Interlocked.CompareExchange(ref _OnAccessEvent, updated, previous);
+				} while ((object)current != (object)previous);
 			}
 			remove
 			{
-				EventHandler<DeviceAccessEventArgs> _OnAccessEvent2;
-				EventHandler<DeviceAccessEventArgs> _OnAccessEvent3 = _OnAccessEvent;
+				EventHandler<DeviceAccessEventArgs> previous;
+				EventHandler<DeviceAccessEventArgs> current = _OnAccessEvent;
 				do
 				{
-					_OnAccessEvent2 = _OnAccessEvent3;
-					EventHandler<DeviceAccessEventArgs> _OnAccessEvent4 = (EventHandler<DeviceAccessEventArgs>)System.Delegate.Remove(_OnAccessEvent2, value);
-					_OnAccessEvent3 = System.Threading.Interlocked.CompareExchange(ref _OnAccessEvent, _OnAccessEvent4, _OnAccessEvent2);
-				} while ((object)_OnAccessEvent3 != (object)_OnAccessEvent2);
+					previous = current;
+					EventHandler<DeviceAccessEventArgs> updated = (EventHandler<DeviceAccessEventArgs>)System.Delegate.Remove(previous, value);
+					current = System.Threading.Interlocked.CompareExchange(ref _OnAccessEvent, updated, previous);
+				} while ((object)current != (object)previous);
 			}
 		}
 
@@ -99,25 +99,25 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
 		{
 			add
 			{
-				EventHandler<DeviceAccessEventArgs> _OnExit2;
-				EventHandler<DeviceAccessEventArgs> _OnExit3 = _OnExit;
+				EventHandler<DeviceAccessEventArgs> previous;
+				EventHandler<DeviceAccessEventArgs> current = _OnExit;
 				do
 				{
-					_OnExit2 = _OnExit3;
-					EventHandler<DeviceAccessEventArgs> _OnExit4 = (EventHandler<DeviceAccessEventArgs>)System.Delegate.Combine(_OnExit2, value);
-					_OnExit3 = System.Threading.Interlocked.CompareExchange(ref _OnExit, _OnExit4, _OnExit2);
-				} while ((object)_OnExit3 != (object)_OnExit2);
+					previous = current;
+					EventHandler<DeviceAccessEventArgs> updated = (EventHandler<DeviceAccessEventArgs>)System.Delegate.Combine(previous, value);
+					current = System.Threading.Interlocked.CompareExchange(ref _OnExit, updated, previous);
+				} while ((object)current != (object)previous);
 			}
 			remove
 			{
-				EventHandler<DeviceAccessEventArgs> _OnExit2;
-				EventHandler<DeviceAccessEventArgs> _OnExit3 = _OnExit;
+				EventHandler<DeviceAccessEventArgs> previous;
+				EventHandler<DeviceAccessEventArgs> current = _OnExit;
 				do
 				{
-					_OnExit2 = _OnExit3;
-					EventHandler<DeviceAccessEventArgs> _OnExit4 = (EventHandler<DeviceAccessEventArgs>)System.Delegate.Remove(_OnExit2, value);
-					_OnExit3 = System.Threading.Interlocked.CompareExchange(ref _OnExit, _OnExit4, _OnExit2);
-				} while ((object)_OnExit3 != (object)_OnExit2);
+					previous = current;
+					EventHandler<DeviceAccessEventArgs> updated = (EventHandler<DeviceAccessEventArgs>)System.Delegate.Remove(previous, value);
+					current = System.Threading.Interlocked.CompareExchange(ref _OnExit, updated, previous);
+				} while ((object)current != (object)previous);
 			}
 		}
 
@@ -127,25 +127,25 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
 		{
 			add
 			{
-				EventHandler<DeviceInfoChangedEventArgs> _OnDeviceInfoChanged2;
-				EventHandler<DeviceInfoChangedEventArgs> _OnDeviceInfoChanged3 = _OnDeviceInfoChanged;
+				EventHandler<DeviceInfoChangedEventArgs> previous;
+				EventHandler<DeviceInfoChangedEventArgs> current = _OnDeviceInfoChanged;
 				do
 				{
-					_OnDeviceInfoChanged2 = _OnDeviceInfoChanged3;
-					EventHandler<DeviceInfoChangedEventArgs> _OnDeviceInfoChanged4 = (EventHandler<DeviceInfoChangedEventArgs>)System.Delegate.Combine(_OnDeviceInfoChanged2, value);
-					_OnDeviceInfoChanged3 = System.Threading.Interlocked.CompareExchange(ref _OnDeviceInfoChanged, _OnDeviceInfoChanged4, _OnDeviceInfoChanged2);
-				} while ((object)_OnDeviceInfoChanged3 != (object)_OnDeviceInfoChanged2);
+					previous = current;
+					EventHandler<DeviceInfoChangedEventArgs> updated = (EventHandler<DeviceInfoChangedEventArgs>)System.Delegate.Combine(previous, value);
+					current = System.Threading.Interlocked.CompareExchange(ref _OnDeviceInfoChanged, updated, previous);
+				} while ((object)current != (object)previous);
 			}
 			remove
 			{
-				EventHandler<DeviceInfoChangedEventArgs> _OnDeviceInfoChanged2;
-				EventHandler<DeviceInfoChangedEventArgs> _OnDeviceInfoChanged3 = _OnDeviceInfoChanged;
+				EventHandler<DeviceInfoChangedEventArgs> previous;
+				EventHandler<DeviceInfoChangedEventArgs> current = _OnDeviceInfoChanged;
 				do
 				{
-					_OnDeviceInfoChanged2 = _OnDeviceInfoChanged3;
-					EventHandler<DeviceInfoChangedEventArgs> _OnDeviceInfoChanged4 = (EventHandler<DeviceInfoChangedEventArgs>)System.Delegate.Remove(_OnDeviceInfoChanged2, value);
-					_OnDeviceInfoChanged3 = System.Threading.Interlocked.CompareExchange(ref _OnDeviceInfoChanged, _OnDeviceInfoChanged4, _OnDeviceInfoChanged2);
-				} while ((object)_OnDeviceInfoChanged3 != (object)_OnDeviceInfoChanged2);
+					previous = current;
+					EventHandler<DeviceInfoChangedEventArgs> updated = (EventHandler<DeviceInfoChangedEventArgs>)System.Delegate.Remove(previous, value);
+					current = System.Threading.Interlocked.CompareExchange(ref _OnDeviceInfoChanged, updated, previous);
+				} while ((object)current != (object)previous);
 			}
 		}
 
