@@ -1495,19 +1495,19 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
         public string GetInternalLogSaveDirRoot()
         {
             ProfIO.SetFileName( System.IO.Path.Combine( this.DocumentFolder, @"Settings\LogUser.ini" ) );
-            string logSaveDirFromProfessionalProfile = null;
+            string logSaveDirFromProfile = null;
             // When LogUser.ini has no Setup.LogSaveDir, the default is DocumentFolder\ReceivedLog.
             // "RecvLog" is always appended, so the result is either <LogSaveDir>\RecvLog or
             // DocumentFolder\ReceivedLog\RecvLog.
-            if( !ProfIO.Read( "Setup", "Setup.LogSaveDir", ref logSaveDirFromProfessionalProfile ) )
+            if( !ProfIO.Read( "Setup", "Setup.LogSaveDir", ref logSaveDirFromProfile ) )
             {
-                logSaveDirFromProfessionalProfile = System.IO.Path.Combine( this.DocumentFolder, "ReceivedLog" );
+                logSaveDirFromProfile = System.IO.Path.Combine( this.DocumentFolder, "ReceivedLog" );
             }
 
             // 設定適用書式：フォルダ名文字列+"\RecvLog";
-            logSaveDirFromProfessionalProfile = System.IO.Path.Combine( logSaveDirFromProfessionalProfile, "RecvLog" );
+            logSaveDirFromProfile = System.IO.Path.Combine( logSaveDirFromProfile, "RecvLog" );
 
-            return logSaveDirFromProfessionalProfile;
+            return logSaveDirFromProfile;
         }
 
         /// <summary>
@@ -1520,14 +1520,14 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
         /// <returns>内部ファイル群を格納しているフォルダのフルパスです。</returns>
         public string GetInternalLogSaveDirSub( Bean bean )
         {
-            string logSaveDirFromProfessionalProfile = this.GetInternalLogSaveDirRoot();
+            string logSaveDirFromProfile = this.GetInternalLogSaveDirRoot();
 
             string mac = bean.GetValueAsString("MacAddress");
 
             // MACアドレスからコロン(:)を取り除く
             mac = mac.Replace( ":", "" );
 
-            return System.IO.Path.Combine( logSaveDirFromProfessionalProfile, mac );
+            return System.IO.Path.Combine( logSaveDirFromProfile, mac );
         }
 
         /// <summary>
