@@ -1204,10 +1204,10 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
                 // 前バージョンのインストールフォルダがあるかチェックする
                 if ( regKeyLMU != null )
                 {
-                    object obj = regKeyLMU.GetValue("OldVersionSetupFilePath");
-                    if ( obj != null )
+                    object regValue = regKeyLMU.GetValue("OldVersionSetupFilePath");
+                    if ( regValue != null )
                     {
-                        sOldVersionSetupFilePath = (string)obj;
+                        sOldVersionSetupFilePath = (string)regValue;
 
                         sOldFilePath = Path.Combine(sOldVersionSetupFilePath, "LogUser.ini");
                         sNewFilePath = Path.Combine(sSettings, "LogUser.ini");
@@ -1231,10 +1231,10 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
             if ( bMigrateData )
             {
                 // データの移行をする
-                string sDir = Path.Combine(sOldVersionSetupFilePath, "Backup.ini");
+                string sBackupIniPath = Path.Combine(sOldVersionSetupFilePath, "Backup.ini");
                 string sBackupDir = null;
                 // 旧バージョンのビューワー情報からログ保存先取得
-                if ( ProfIO.SetFileName( sDir ) )
+                if ( ProfIO.SetFileName( sBackupIniPath ) )
                 {
                     // The receive-log folder from the old Backup.ini is carried over as
                     // Setup.LogSaveDir in the migrated LogUser.ini. If the Backup.ini read fails,
