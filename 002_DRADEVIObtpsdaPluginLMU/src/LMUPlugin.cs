@@ -1387,8 +1387,8 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
                 // "0011AABBCCDD".
                 string mac = bean.GetValueAsString("MacAddress").ToUpper();
                 mac = mac.Replace( ":", "" );
-                bool flag = this.GetSaveJobLogFlag( bean );
-                LMUAction.m_SaveJobLogList.SetSaveFlag( mac, flag );
+                bool bSaveJobLog = this.GetSaveJobLogFlag( bean );
+                LMUAction.m_SaveJobLogList.SetSaveFlag( mac, bSaveJobLog );
             }
 
             return actionList;
@@ -1581,7 +1581,7 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
         /// <returns>ジョブログの保存無効の場合：false、ジョブログの保存有効の場合：true</returns>
         public bool GetSaveJobLogFlag( Bean bean )
         {
-            bool flag = false;
+            bool bSaveJobLog = false;
             string logFilePath = this.GetInternalSaveJobLogSettingFileName( bean );
 
             // 設定ファイルが存在するか確認
@@ -1606,7 +1606,7 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
                             if ( xr.Name == "SaveJobLog" )
                             {
                                 // ここにジョブログ保存の有無がもどる
-                                flag = (xr.ReadString() == "true") ? true : false;
+                                bSaveJobLog = (xr.ReadString() == "true") ? true : false;
                                 break;
                             }
                         }
@@ -1617,7 +1617,7 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
             {
                 return false;
             }
-            return flag;
+            return bSaveJobLog;
         }
 
         /// <summary>
