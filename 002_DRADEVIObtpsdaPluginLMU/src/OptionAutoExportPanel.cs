@@ -147,25 +147,27 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
             if (radioButtonMaxOverWrite.Checked)
             {
                 // ログファイル上限時処理：上書きする
-                OptionLogMaxSize dlg = new OptionLogMaxSize();
-                dlg.DeviceCount = m_lmuOption.TargetDeviceCount;
-                dlg.MaxSize = m_nLogMaxSize;
-                if (dlg.ShowDialog() == DialogResult.OK)
+                using (OptionLogMaxSize dlg = new OptionLogMaxSize())
                 {
-                    m_nLogMaxSize = dlg.MaxSize;
+                    dlg.DeviceCount = m_lmuOption.TargetDeviceCount;
+                    dlg.MaxSize = m_nLogMaxSize;
+                    if (dlg.ShowDialog() == DialogResult.OK)
+                    {
+                        m_nLogMaxSize = dlg.MaxSize;
+                    }
                 }
-                dlg.Dispose();
             }
             else
             {
                 // ログファイル上限時処理：ログを書き出す
-                OptionLogMaxExport dlg = new OptionLogMaxExport();
-                dlg.Ratio = m_nLogMaxRatio;
-                if (dlg.ShowDialog() == DialogResult.OK)
+                using (OptionLogMaxExport dlg = new OptionLogMaxExport())
                 {
-                    m_nLogMaxRatio = dlg.Ratio;
+                    dlg.Ratio = m_nLogMaxRatio;
+                    if (dlg.ShowDialog() == DialogResult.OK)
+                    {
+                        m_nLogMaxRatio = dlg.Ratio;
+                    }
                 }
-                dlg.Dispose();
             }
         }
 
@@ -173,29 +175,28 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
         {
             LMUPlugin.IsDirectoryAccessible(textBoxExportSaveDir.Text);
 
-            System.Windows.Forms.FolderBrowserDialog dlg = new System.Windows.Forms.FolderBrowserDialog();
-            dlg.Description = Message.Option_AutoExport_FolderSelect;
-            dlg.SelectedPath = textBoxExportSaveDir.Text;
-            // Only existing folders can be picked.
-            dlg.ShowNewFolderButton = false;
+            using (System.Windows.Forms.FolderBrowserDialog dlg = new System.Windows.Forms.FolderBrowserDialog())
+            {
+                dlg.Description = Message.Option_AutoExport_FolderSelect;
+                dlg.SelectedPath = textBoxExportSaveDir.Text;
+                // Only existing folders can be picked.
+                dlg.ShowNewFolderButton = false;
 
-            if (dlg.ShowDialog() != System.Windows.Forms.DialogResult.OK)
-            {// Cancel
-                dlg.Dispose();
-                return;
+                if (dlg.ShowDialog() != System.Windows.Forms.DialogResult.OK)
+                {// Cancel
+                    return;
+                }
+
+                // アクセスチェック
+                if (!LMUPlugin.IsDirectoryAccessible(dlg.SelectedPath))
+                {// アクセス不能
+                    MessageBox.Show(Message.Common_Folder_AccessDeny, Application.ProductName,
+                                    MessageBoxButtons.OK, MessageBoxIcon.Information);
+                    return;
+                }
+
+                textBoxExportSaveDir.Text = dlg.SelectedPath;
             }
-
-            // アクセスチェック
-            if (!LMUPlugin.IsDirectoryAccessible(dlg.SelectedPath))
-            {// アクセス不能
-                MessageBox.Show(Message.Common_Folder_AccessDeny, Application.ProductName,
-                                MessageBoxButtons.OK, MessageBoxIcon.Information);
-                dlg.Dispose();
-                return;
-            }
-
-            textBoxExportSaveDir.Text = dlg.SelectedPath;
-            dlg.Dispose();
         }
 
         /// <summary>
