@@ -91,14 +91,7 @@ namespace DRADEVIO.bt.psda.Plugin.LMU
             // The target is kept, so a later MoveSmooth() with no argument heads for the same
             // position.
             m_nMax = nMax;
-            int pos = progressBar.Value;
-            while (pos < m_nMax && pos < progressBar.Maximum)
-            {
-                progressBar.PerformStep();
-                progressBar.Refresh();
-                pos = progressBar.Value;
-            }
-            return true;
+            return MoveSmooth();
         }
 
         /// <summary>
