@@ -8,7 +8,7 @@
 //   active            ChangeWindowState("Active") to the running actions
 //   context           ChangeAppContext with the AppContext read again from PsdaHost.xml
 //   (empty line, or the end of the input)   quit: IsAlive, ConfirmQuit and DoQuit for each action still running
-// The job ends when no action runs any more.
+// The job ends when no action runs any more: the plug-in is disposed and the host exits with 0.
 using System;
 using System.Collections.Concurrent;
 using System.Collections.Generic;
@@ -88,6 +88,10 @@ namespace PsdaHost
                     Console.WriteLine("Not an action with known device keys: " + sLine);
                 }
             }
+            // Mono, on its way out of Main, waits for the reader thread to take its abort, and may wait for ever
+            // while the thread is blocked in Console.ReadLine; Environment.Exit does not wait for it.
+            plugin.Dispose();
+            Environment.Exit(0);
             return 0;
         }
 
